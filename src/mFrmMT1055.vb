@@ -404,6 +404,7 @@ Public Class mFrmMT1055
             .gudtチェックボックス項目Data(C_基本 + C_チェック1).mblnchkNm2_Chk = True
             .gudtラジオボックス項目Data(C_基本 + C_ラジオ1).mblnchkNm1_Chk = True
             .gudtラジオボックス項目Data(C_基本 + C_ラジオ3).mblnchkNm1_Chk = True
+            Call subCommand_処理()
 
             ' ShowDialog blocks until the dialog closes. Closing this hidden host form afterwards
             ' ends Application.Run in Main.
@@ -1471,10 +1472,8 @@ Public Class mFrmMT1055
                 strOrder = "CHIKU_CD ASC"
         End Select
 
-        ' A top-N of 0 sets the record count to 0 and leaves gdtbMain as loaded, so every caller
-        ' treats the run as empty and prints or exports nothing.
+        ' A top-N of 0 keeps every record of gdtbMain as loaded.
         If intFromRank = 0 Then       ''全てのレコード
-            mdecRec_Cnt = 0
             Exit Sub
 
         End If
