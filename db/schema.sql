@@ -1,22 +1,21 @@
 -- Tables of the "mate" database that MT1055 reads (PostgreSQL stands in for the suite's server),
--- with the fixed rows the program needs: its messages and the system row of company 1.
-SET client_min_messages = warning;
-DROP TABLE IF EXISTS msg, systm, sname, kmf;
+-- with the fixed rows the program needs: its messages and the system row of company 1. Loading it
+-- again keeps the data that is there.
 
-CREATE TABLE msg (
+CREATE TABLE IF NOT EXISTS msg (
     msg_no  integer PRIMARY KEY,
     msg     text    NOT NULL
 );
 
 -- System master: first month of the business year and closing day, per company.
-CREATE TABLE systm (
+CREATE TABLE IF NOT EXISTS systm (
     kaisya  integer PRIMARY KEY,
     hajime  integer NOT NULL,
     sime    integer NOT NULL
 );
 
 -- Name master: names by main and sub code; main 22 holds the district names (sub = district code).
-CREATE TABLE sname (
+CREATE TABLE IF NOT EXISTS sname (
     kaisya  integer NOT NULL,
     main    integer NOT NULL,
     sub     bigint  NOT NULL,
@@ -26,7 +25,7 @@ CREATE TABLE sname (
 );
 
 -- Customer master: home store, district, rank and last sale date (yyyymmdd, 0 = none).
-CREATE TABLE kmf (
+CREATE TABLE IF NOT EXISTS kmf (
     kaisya   integer NOT NULL,
     kyaku_cd bigint  NOT NULL,
     kyaku_nm text    NOT NULL DEFAULT '',
@@ -54,6 +53,7 @@ INSERT INTO msg (msg_no, msg) VALUES
     (28, 'ＰＤＦファイルを書き出しています。'),
     (29, 'ＰＤＦファイルを書き出しました。'),
     (37, '検索しています。'),
-    (90, '画面定義ファイルが読めません。');
+    (90, '画面定義ファイルが読めません。')
+ON CONFLICT DO NOTHING;
 
-INSERT INTO systm (kaisya, hajime, sime) VALUES (1, 4, 31);
+INSERT INTO systm (kaisya, hajime, sime) VALUES (1, 4, 31) ON CONFLICT DO NOTHING;

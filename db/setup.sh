@@ -11,4 +11,4 @@ DO $$ BEGIN
 END $$;
 SELECT 'CREATE DATABASE mt1055 OWNER mt1055' WHERE NOT EXISTS (SELECT FROM pg_database WHERE datname = 'mt1055')\gexec
 SQL
-PGPASSWORD=mt1055 psql -h localhost -U mt1055 -d mt1055 -v ON_ERROR_STOP=1 -q -f schema.sql
+PGPASSWORD=mt1055 PGOPTIONS="-c client_min_messages=warning" psql -h localhost -U mt1055 -d mt1055 -v ON_ERROR_STOP=1 -q -f schema.sql

@@ -6,8 +6,8 @@ Public Class FrmMT1055_設定
     Inherits Form
 
     Private cmbPrinter As New ComboBox With {.Location = New Point(100, 20), .Width = 280}
-    Private WithEvents btnOK As New Button With {.Text = "OK", .Location = New Point(210, 60), .DialogResult = DialogResult.OK}
-    Private btnCancel As New Button With {.Text = "キャンセル", .Location = New Point(300, 60), .DialogResult = DialogResult.Cancel}
+    Private WithEvents btnOK As New Button With {.Text = "OK", .Location = New Point(210, 60), .Size = New Size(80, 30), .DialogResult = DialogResult.OK}
+    Private btnCancel As New Button With {.Text = "キャンセル", .Location = New Point(300, 60), .Size = New Size(80, 30), .DialogResult = DialogResult.Cancel}
 
     Public Sub New()
         Me.Text = gstrPGMID & " 設定"

@@ -231,6 +231,11 @@ Namespace DataDynamics.ActiveReports.Document
                 Me.Lines = value.Text.Replace(vbCr, "").Split(New Char() {ChrW(12), ChrW(10)})
             End Set
         End Property
+
+        Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+            MyBase.OnGotFocus(e)
+            Me.Select(0, 0)
+        End Sub
     End Class
 
     Public Class PdfExport
