@@ -207,6 +207,8 @@ Partial Public Class Frm顧客範囲
                     CntHP.mcntHP_Disp()
                 End If
             Case Else
+                '入力中の項目は離れた時と同じくチェック
+                If TypeOf Me.ActiveControl Is NnsTextBox.NnsTextBox Then subTxt_Validating(Me.ActiveControl, New System.ComponentModel.CancelEventArgs)
                 RaiseEvent Frm顧客範囲_Out(intKey)
         End Select
     End Sub

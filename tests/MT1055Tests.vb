@@ -178,6 +178,7 @@ Public Class MT1055Tests
     <Test>
     Public Sub Refusals_LettersNoStoreCheckAndNoCustomers()
         subRun(Sub(frm)
+                   frm.txt地区From.Focus()
                    Assert.That(fncLeave(frm.txt地区From, "abc"), [Is].True)
                    Assert.That(frm.CntFP.mcntFPstrMsg, [Is].EqualTo("再入力してください。"))
                    Assert.That(fncLeave(frm.txt日付From, "20261340"), [Is].True)
@@ -185,6 +186,11 @@ Public Class MT1055Tests
                    subKey(frm, Keys.F5)
                    Assert.That(frm.CntFP.mcntFPstrMsg, [Is].EqualTo("再入力してください。"))
                    Assert.That(fncLeave(frm.txt日付From, CStr(fncDate(0))) Or fncLeave(frm.txt地区From, "0"), [Is].False)
+                   frm.txt地区From.Text = "xyz"
+                   frm.CntFP.mcntFPstrMsg = ""
+                   subKey(frm, Keys.F5)
+                   Assert.That(frm.CntFP.mcntFPstrMsg, [Is].EqualTo("再入力してください。"))
+                   fncLeave(frm.txt地区From, "0")
 
                    frm.chk1_1.Checked = False
                    frm.chk1_2.Checked = False
