@@ -4,7 +4,8 @@ set -e
 cd "$(dirname "$0")"
 PKGS="mono-complete xvfb xauth fonts-noto-cjk postgresql"
 dpkg -s $PKGS >/dev/null 2>&1 || { apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q $PKGS >/dev/null; }
-service postgresql start
+# A lock file left by a server that is no longer running would stop the start.
+pg_isready -q || { rm -f /var/run/postgresql/.s.PGSQL.*.lock; service postgresql start; }
 db/setup.sh
 dotnet build tests -nologo -v q
 cd tests/bin/Debug/net48
