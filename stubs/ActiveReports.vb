@@ -189,7 +189,6 @@ Namespace DataDynamics.ActiveReports
                 intRow += 1
             Loop
             If sbPage IsNot Nothing Then Document.Pages.Add(sbPage.ToString())
-            Document.Bookmarks.AddRange(secDetail.mBookmarks)
         End Sub
     End Class
 End Namespace
@@ -198,7 +197,6 @@ Namespace DataDynamics.ActiveReports.Document
     ''' <summary>The run's pages as text, printed to a text file named after the printer.</summary>
     Public Class Document
         Public Pages As New List(Of String)
-        Public Bookmarks As New List(Of String)
         Public PrinterName As String = ""
 
         Public ReadOnly Property Text As String
