@@ -1472,9 +1472,9 @@ Public Class mFrmMT1055
                 strOrder = "CHIKU_CD ASC"
         End Select
 
-        ' A top-N of 0 keeps every record of gdtbMain as loaded.
+        ' A top-N of 0 takes every record of gdtbMain as its N, so they are all sorted too.
         If intFromRank = 0 Then       ''全てのレコード
-            Exit Sub
+            intFromRank = gdtbMain.Rows.Count
 
         End If
 

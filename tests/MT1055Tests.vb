@@ -73,12 +73,11 @@ Public Class MT1055Tests
     <Test>
     Public Sub TopN_CutsInQueryOrderThenSorts()
         subRun(Sub(frm)
-                   Assert.That(fncCsvCodes(frm), [Is].EqualTo({"1002", "1001", "1004"}))
-                   frm.txt順位From.Text = "2"
-                   Assert.That(fncCsvCodes(frm), [Is].EqualTo({"1001", "1002"}))
-                   frm.txt順位From.Text = "3"
                    frm.rbn1_2.Checked = True
                    Assert.That(fncCsvCodes(frm), [Is].EqualTo({"1001", "1002", "1004"}))
+                   frm.rbn1_1.Checked = True
+                   frm.txt順位From.Text = "2"
+                   Assert.That(fncCsvCodes(frm), [Is].EqualTo({"1001", "1002"}))
                End Sub)
     End Sub
 
@@ -122,9 +121,9 @@ Public Class MT1055Tests
         Dim strLines() As String = File.ReadAllLines(mstrOut & ".CSV", SJIS)
         Assert.That(strLines(0), [Is].EqualTo("休眠リスト(MT1055)"))
         Assert.That(strLines(2), [Is].EqualTo("得意先番号,得意先名称,住所,電話番号,店舗,地区,ﾗﾝｸ,休眠期間,最終売上日"))
-        Assert.That(strLines.Skip(3), [Is].EqualTo({"1002,鈴木花子,札幌市中央区,011-222,2,北地区,1,400," & fncDate(400) & ",",
+        Assert.That(strLines.Skip(3), [Is].EqualTo({"1004,高橋三郎,東京都港区,,1,中央地区,2,5," & fncDate(5) & ",",
                                                   "1001,山田太郎,東京都千代田区1-1,03-1111,1,中央地区,3,100," & fncDate(100) & ",",
-                                                  "1004,高橋三郎,東京都港区,,1,中央地区,2,5," & fncDate(5) & ","}))
+                                                  "1002,鈴木花子,札幌市中央区,011-222,2,北地区,1,400," & fncDate(400) & ","}))
     End Sub
 
     <Test>
@@ -132,7 +131,7 @@ Public Class MT1055Tests
         subRun(Sub(frm) subKey(frm, Keys.F9))
         Dim strPieces() As String = fncPrinted("default").Split(ChrW(12))
         Assert.That(strPieces.Length, [Is].EqualTo(3))
-        Assert.That(strPieces(0), Does.Contain("〒060-0001").[And].Contain("札幌市中央区").[And].Contain("鈴木花子 様").[And].Contain("担当者:00001"))
+        Assert.That(strPieces(0), Does.Contain("〒100-0003").[And].Contain("東京都港区").[And].Contain("高橋三郎 様").[And].Contain("担当者:00001"))
     End Sub
 
     <Test>
