@@ -21,16 +21,18 @@ Public Class mFrmRptPrint
         rpt = New RptMT1055_Out
         rpt.Run()
 
+        ' Types 2 and 3 end the dialog once it is up, by its DialogResult: Mono ignores Close() here,
+        ' and a dialog ended inside Load leaves the screen without the keyboard focus.
         Select Case gintPrintType
             Case 1  '表示
                 mViewer.Document = rpt.Document
             Case 2  '即印字
                 rpt.Document.PrinterName = gstrPrinterNm
                 rpt.Document.Print()
-                Me.Close()
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.DialogResult = DialogResult.OK))
             Case 3  'ＰＤＦ
                 Call New DataDynamics.ActiveReports.Document.PdfExport().Export(rpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.DialogResult = DialogResult.OK))
         End Select
     End Sub
 End Class

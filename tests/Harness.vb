@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' Runs the program as Main does, against a database of the tests' own, and answers its dialogs:
 ''' message boxes are recorded and closed, the preview is read and closed, an input box or the
-''' settings screen gets mstrAnswer and OK.
+''' settings screen gets mstrAnswer and OK; a print or PDF form still open fails the run.
 ''' </summary>
 Public Module Harness
     Public Const C_DB As String = "Host=localhost;Port=5432;Username=mt1055;Password=mt1055;Database="
@@ -14,6 +14,8 @@ Public Module Harness
     Public mlstMsgBox As New List(Of String)
     Public mstrViewer As String
     Public mstrAnswer As String
+    Private mblnPrintLeftOpen As Boolean
+    Private mfrmPrintSeen As Form
 
     Public Function fncDate(ByVal intDaysAgo As Integer) As Integer
         Return CInt(Today.AddDays(-intDaysAgo).ToString("yyyyMMdd"))
@@ -57,10 +59,16 @@ Public Module Harness
         gFrmMs_Get = New FrmMs_Get : gFrm集計明細 = New Frm集計明細 : gFrm顧客範囲 = New Frm顧客範囲
         mcnnMate = New NpgsqlConnection : gdtbMain = New DataTable : gdtbSname = New DataTable
         ReDim gudtチェックボックス項目Data(2) : ReDim gudtラジオボックス項目Data(3) : gintRbnFlag1 = 0
-        mlstMsgBox.Clear() : mstrViewer = Nothing
+        mlstMsgBox.Clear() : mstrViewer = Nothing : mblnPrintLeftOpen = False
         Dim frm As Frm顧客範囲 = gFrm顧客範囲
         AddHandler frm.Shown, Sub()
                                   Try
+                                      ' Active, as a user's screen is, so the dialogs it opens are owned by it.
+                                      Dim datEnd As Date = Now.AddSeconds(10)
+                                      Do Until Form.ActiveForm Is frm
+                                          If Now > datEnd Then Throw New Exception("The screen did not become active.")
+                                          Application.DoEvents()
+                                      Loop
                                       act(frm)
                                   Catch ex As Exception
                                       exAct = ex
@@ -73,13 +81,19 @@ Public Module Harness
             Application.Run(New mFrmMT1055)
         End Using
         If exAct IsNot Nothing Then Throw New Exception(exAct.Message, exAct)
+        If mblnPrintLeftOpen Then Throw New Exception("A print form of type 2 or 3 was left open.")
     End Sub
 
     Private Sub subAnswer(sender As Object, e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If TypeOf frm Is mFrmMT1055 OrElse TypeOf frm Is Frm顧客範囲 OrElse Not frm.Visible Then Continue For
             Dim ctlAll As List(Of Control) = fncControls(frm)
-            If TypeOf frm Is mFrmRptPrint Then
+            If TypeOf frm Is mFrmRptPrint And gintPrintType <> 1 Then
+                ' Printing and PDF end their form themselves: one still open at a second tick is left behind.
+                If frm Is mfrmPrintSeen Then mblnPrintLeftOpen = True : frm.DialogResult = DialogResult.Cancel
+                mfrmPrintSeen = frm
+                Continue For
+            ElseIf TypeOf frm Is mFrmRptPrint Then
                 mstrViewer = ctlAll.OfType(Of TextBoxBase)().First().Text
             ElseIf ctlAll.Any(Function(c) TypeOf c Is TextBoxBase Or TypeOf c Is ComboBox) Then
                 ctlAll.First(Function(c) TypeOf c Is TextBoxBase Or TypeOf c Is ComboBox).Text = mstrAnswer
