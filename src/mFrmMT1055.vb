@@ -1059,6 +1059,7 @@ Public Class mFrmMT1055
                 Case C_F設定
                     Dim FrmSet As New FrmMT1055_設定
                     FrmSet.ShowDialog()
+                    FrmSet.Dispose()
                     FrmSet = Nothing
 
                     Call .CntFP.cntsubFP_Disp(1)
@@ -1079,6 +1080,7 @@ Public Class mFrmMT1055
                             ' for immediate print, 3 for PDF.
                             gintPrintType = 1
                             Call FrmMT1055_RPT.ShowDialog()
+                            FrmMT1055_RPT.Dispose()
                             FrmMT1055_RPT = Nothing
                         End If
 
@@ -1090,6 +1092,7 @@ Public Class mFrmMT1055
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 2
                             Call FrmMT1055_RPT.ShowDialog()
+                            FrmMT1055_RPT.Dispose()
                             FrmMT1055_RPT = Nothing
                         End If
 
@@ -1112,6 +1115,7 @@ Public Class mFrmMT1055
                             If intRet = 0 Then
                                 gintPrintType = 3
                                 Call FrmMT1055_RPT.ShowDialog()
+                                FrmMT1055_RPT.Dispose()
                                 FrmMT1055_RPT = Nothing
                             End If
                         Else
