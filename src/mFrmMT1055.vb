@@ -387,15 +387,15 @@ Public Class mFrmMT1055
             .CntHP.mcntHP_Disp()
 
             ' These flags are set after the copy above so that the copy does not overwrite them.
-            .Fkey(C_F終了 + 0) = True        '終了
-            .Fkey(C_F中止 + 0) = True        '中止
-            .Fkey(C_F印刷 + 0) = True        '表示
-            .Fkey(C_F即印刷 + 0) = True    '即印字
-            .Fkey(C_FＰＤＦ + 0) = True
-            .Fkey(C_FＣＳＶ + 0) = True
-            .Fkey(C_FＤＭ + 0) = True
-            .Fkey(C_F担当 + 0) = True
-            .Fkey(C_F設定 + 0) = True
+            .Fkey(C_F終了 + C_基本) = True        '終了
+            .Fkey(C_F中止 + C_基本) = True        '中止
+            .Fkey(C_F印刷 + C_基本) = True        '表示
+            .Fkey(C_F即印刷 + C_基本) = True    '即印字
+            .Fkey(C_FＰＤＦ + C_基本) = True
+            .Fkey(C_FＣＳＶ + C_基本) = True
+            .Fkey(C_FＤＭ + C_基本) = True
+            .Fkey(C_F担当 + C_基本) = True
+            .Fkey(C_F設定 + C_基本) = True
 
             .subFkey_Function()
 
@@ -1232,7 +1232,7 @@ Public Class mFrmMT1055
     ''' </summary>
     Private Sub gFrm顧客範囲_ShownGo()
         If gintIni処理店舗 <> 99999 Then
-            gFrm顧客範囲.gudt項目Data(1).mintToTxtFlag = C_基本
+            gFrm顧客範囲.gudt項目Data(C_店舗).mintToTxtFlag = C_基本
             gFrm顧客範囲.txt年齢From.SelectAll()
         End If
     End Sub
@@ -1254,10 +1254,9 @@ Public Class mFrmMT1055
             ' every call, so the next focus loss recalculates.
             If .mblnChk_Cancel = False Then
                 Select Case e
-                    ' 17 and 5 are the From positions of the dormant-days and last-sale-date
-                    ' fields (C_年齢F, C_日付F). These two cases keep those boxes in step with each
-                    ' other.
-                    Case 17      '年齢連番
+                    ' The From boxes of the dormant-days and last-sale-date fields are kept in
+                    ' step with each other.
+                    Case C_年齢F      '年齢連番
                         ' mintSYSDATE is taken as an 8-digit yyyymmdd value. Mid cuts it into
                         ' yyyy/mm/dd so that CType can parse it.
                         strSysdate = Mid(gobjCommDB.mintSYSDATE, 1, 4) & "/" & Mid(gobjCommDB.mintSYSDATE, 5, 2) & "/" & Mid(gobjCommDB.mintSYSDATE, 7, 2)
@@ -1269,7 +1268,7 @@ Public Class mFrmMT1055
                         .txt日付From.Text = DateAdd(DateInterval.Day, intSoSa_Nen, datedate)
                         .txt日付From.Focus()
 
-                    Case 5      '年月日連番
+                    Case C_日付F      '年月日連番
                         strSysdate = Mid(gobjCommDB.mintSYSDATE, 1, 4) & "/" & Mid(gobjCommDB.mintSYSDATE, 5, 2) & "/" & Mid(gobjCommDB.mintSYSDATE, 7, 2)
                         datedate = CType(strSysdate, Date)
                         ' Both sides are yyyymmdd integers once the slashes are removed. A date on
