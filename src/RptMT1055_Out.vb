@@ -80,9 +80,6 @@ Partial Public Class RptMT1055_Out
     End Sub
 
     Private Sub RptMT1055_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-        Dim intColumnCount As Integer = gdtbMain.Columns.Count
-        Dim intI2 As Integer = 0
-
         ' Past the last row the engine is told there is no more data. An empty table ends at the
         ' first call, so no detail rows print.
         If mintI > mintDitailMax - 1 Then
@@ -216,11 +213,7 @@ Partial Public Class RptMT1055_Out
 
         'ヘッダー:検索条件
         Dim mintFlagGyo As Integer = 0  '項目使用フラグのカウント用
-        Dim mintToTxtFlagGyo As Integer = 0  'ToTxtフラグのカウント用
         Dim mFromToDataAry() As FromToData '従属項目From-Toの配列
-        Dim mFromToNechard As FromToData
-
-        mintFlagGyo = 0
 
         ' Slot 0 is never filled. The first flagged item lands in slot 1.
         ReDim mFromToDataAry(0)

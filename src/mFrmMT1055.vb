@@ -840,7 +840,6 @@ Public Class mFrmMT1055
 	'   機能      : 対象ﾃﾞｰﾀをCSVファイルに書き出し処理
 	'------------------------------------------------------------------------------------
 	Private Sub subＣＳＶ書出処理()
-        Dim strFileNm As String
         Dim intResult As Integer
         Dim blnRet As Boolean
 
@@ -865,7 +864,6 @@ Public Class mFrmMT1055
 		gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 
 		gobjCommDB.pfcCSV_Write_Main()
-        strFileNm = gobjCommDB.mstrCSV_Write_File_Name
         intResult = gobjCommDB.mintCSV_Write_Status
 
         ' Status from pfcCSV_Write_Main: 0 written, 1 cancelled, 2 file not accessible, anything
@@ -984,13 +982,11 @@ Public Class mFrmMT1055
 	'------------------------------------------------------------------------------------
 	Private Function fncCSV_Write_Item() As Boolean
 		Dim intRecCnt As Integer    ' レコード数
-		Dim intColCnt As Integer    ' カラム数      
         Dim strROW As String
         Dim datDate As Date
         Dim strSysDate As String
 
 
-        intColCnt = gdtbMain.Columns.Count
 		intRecCnt = 0
 
 		'---------------------------------------------------
@@ -1119,9 +1115,7 @@ Public Class mFrmMT1055
                                 FrmMT1055_RPT = Nothing
                             End If
                         Else
-                            With gobjCommDB
-                                gFrm顧客範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            .CntFP.mcntFPstrMsg = ""
                             Call .CntFP.cntsubFP_Disp(C_F印刷)
 
                         End If
@@ -1150,8 +1144,6 @@ Public Class mFrmMT1055
             End Select
 
         End With
-
-        e = 0
 
     End Sub
     ''' <summary>
@@ -1190,7 +1182,6 @@ Public Class mFrmMT1055
 
     Private Sub SubＤＭ発行処理()
         Dim intI As Integer
-        Dim intJ As Integer
         Dim intKyakuCnt As Integer = gdtbMain.Rows.Count
         Dim dr As DataRow
 
@@ -1207,7 +1198,6 @@ Public Class mFrmMT1055
             ' the real count.
             ReDim .mlngKyaku(intKyakuCnt)
 
-            intJ = 0
             For intI = 0 To (intKyakuCnt - 1)
                 dr = gdtbMain.Rows(intI)
                 .mlngKyaku(intI) = dr("KYAKU_CD")
@@ -1326,7 +1316,6 @@ Public Class mFrmMT1055
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
 
         gobjCommDB.pfcCSV_Write_Main()
-        Dim strFileNm As String = gobjCommDB.mstrCSV_Write_File_Name
         Dim intResult As Integer = gobjCommDB.mintCSV_Write_Status
 
         Select Case intResult
