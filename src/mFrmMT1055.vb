@@ -421,14 +421,14 @@ Public Class mFrmMT1055
                 Case C_チェック1                        '連番１
                     ' A missing, non-numeric or zero first argument selects option 6, as does any
                     ' number outside 1 to 6. An argument of 3 selects option 3.
-                    If gudtCommandData(C_ラジオ1).mstrConnand = Nothing Then
+                    If gudtCommandData(C_ラジオ1).mstrCommand = Nothing Then
                         .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
-                    ElseIf Not IsNumeric(gudtCommandData(C_ラジオ1).mstrConnand) Then
+                    ElseIf Not IsNumeric(gudtCommandData(C_ラジオ1).mstrCommand) Then
                         .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
-                    ElseIf CInt(gudtCommandData(C_ラジオ1).mstrConnand) = 0 Then
+                    ElseIf CInt(gudtCommandData(C_ラジオ1).mstrCommand) = 0 Then
                         .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                     Else
-                        Select Case CInt(gudtCommandData(C_ラジオ1).mstrConnand)
+                        Select Case CInt(gudtCommandData(C_ラジオ1).mstrCommand)
                             Case 1  '会社
                                 .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True
                             Case 2  '事業所店舗
@@ -637,18 +637,18 @@ Public Class mFrmMT1055
 
             Select Case intI
                 Case 0
-                    gudtCommandData(C_ラジオ1).mstrConnand = strData(0)
+                    gudtCommandData(C_ラジオ1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(C_ラジオ2).mstrConnand = strData(1)
+                    gudtCommandData(C_ラジオ2).mstrCommand = strData(1)
 
                 Case 2
-                    gudtCommandData(C_ラジオ3).mstrConnand = strData(2)
+                    gudtCommandData(C_ラジオ3).mstrCommand = strData(2)
 
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
 
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
 
 
             End Select

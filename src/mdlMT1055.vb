@@ -150,7 +150,7 @@ Public Module mdlMT1055
     End Structure
 
     Public Structure udtCommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     Public Structure udt帳票ヘッダー項目Data
