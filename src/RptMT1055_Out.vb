@@ -79,7 +79,7 @@ Partial Public Class RptMT1055_Out
         gcntFP.mcntFPintPbar(0) = mintDitailMax
     End Sub
 
-    Private Sub RptMT1055_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptMT1055_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         ' Past the last row the engine is told there is no more data. An empty table ends at the
         ' first call, so no detail rows print.
         If mintI > mintDitailMax - 1 Then
